@@ -1,0 +1,4 @@
+Public Class Browser
+    Public Property Name As String
+    Public Property Exe As String
+End Class
