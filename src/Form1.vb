@@ -47,6 +47,13 @@ Public Class Form1
 
             loadbrowserdropdown()
 
+            If ConfigurationManager.AppSettings("ServerIP") <> "" Then
+                IP = EncryptDecrypt(ConfigurationManager.AppSettings("ServerIP"), 300)
+                AllIP = IP
+                strConnectionString = EncryptDecrypt(ConfigurationManager.AppSettings("ConnectionString"), 300)
+                strConnectionStringLive = strConnectionString
+            End If
+
             strConnectionString = NetWorkPing()
 
             ComboBox2.DataSource = GetDataTable("EXEC spGetSecModule", EncryptDecrypt(strConnectionString, 300))
