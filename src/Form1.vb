@@ -179,6 +179,7 @@ Public Class Form1
 
 
                                     MessageBox.Show("Security Token Generate Successfully.", "Security Token Ganerator", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                                    ClearBrowserCache(ComboBox3.SelectedItem)
                                     Process.Start(browserExe, conURL)
                                     Me.Close()
 
@@ -197,6 +198,7 @@ Public Class Form1
 
 
                                 MessageBox.Show("Security Token Generate Successfully.", "Security Token Ganerator", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                                ClearBrowserCache(ComboBox3.SelectedItem)
                                 Process.Start(browserExe, conURL)
                                 Me.Close()
 
