@@ -6,7 +6,7 @@ Public Module Given
     ' Runs one statement on the database behind the stand-in, the values as its parameters $1, $2, ...;
     ' returns the first value of the first row.
     Public Function Sql(ByVal text As String, ByVal ParamArray values As Object()) As Object
-        Using connection As New NpgsqlConnection("Host=127.0.0.1;Username=selretro;Password=selretro;Database=selretro")
+        Using connection As New NpgsqlConnection("Host=127.0.0.1;Username=selretro;Password=selretro;Database=selretro_tests")
             connection.Open()
             Dim command As New NpgsqlCommand(text, connection)
             For Each value As Object In values
