@@ -8,7 +8,7 @@ CREATE TABLE SecUser (UserID serial PRIMARY KEY, UserName text UNIQUE NOT NULL, 
     Usersecflage text, Macaddress text, Computername text, Windowloginname text);
 CREATE TABLE SecUserLogin (UserID integer REFERENCES SecUser, LoginTime timestamp NOT NULL DEFAULT now());
 CREATE TABLE SecUserLoginStatus (UserID integer REFERENCES SecUser, IPAddress text, Macaddress text, Computername text,
-    Windowloginname text, Status text, UserMacaddress text, DateTime text, LoginTime timestamp NOT NULL DEFAULT now());
+    Windowloginname text, Status text, UserMacaddress text, DateTime text);
 
 CREATE FUNCTION spGetSecModule() RETURNS TABLE ("VID" integer, "VName" text) LANGUAGE sql
     AS $$ SELECT VID, VName FROM SecModule ORDER BY VID $$;

@@ -1,7 +1,8 @@
 ' What each test records before it runs the window: its rows in PostgreSQL, behind the SQL Server stand-in,
 ' and the host's registry values.
 Public Module Given
-    Public ReadOnly BrowserDir As String = "/tmp/selretro-tests"
+    Public Const BrowserDir As String = "/tmp/selretro-tests"
+    Public Const Node As String = "SOFTWARE\Clients\StartMenuInternet"
 
     ' Runs one statement on the database behind the stand-in, the values as its parameters $1, $2, ...;
     ' returns the first value of the first row.

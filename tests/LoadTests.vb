@@ -1,5 +1,4 @@
 Public Class LoadTests
-    Private Const Node As String = "SOFTWARE\Clients\StartMenuInternet"
 
     <Fact>
     Public Sub BrowserListComesFromTheRegistryWithoutEdgeAndTheDefaultSelected()

@@ -1,5 +1,4 @@
 Public Class LoginTests
-    Private Const Node As String = "SOFTWARE\Clients\StartMenuInternet"
     Private Const Url As String = "http://localhost/erp/1?UserID="
     Private Const OtherMac As String = "FFFFFFFFFFF0;"
 

@@ -1,8 +1,9 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ' Runs a real Form1 as the program does (Application.Run on its own thread), takes each step on that thread
-' once no message box is open, and reads and closes every message box rather than waiting on it. When the steps
-' are done and the window is still open, it notes each control's text (and each list's items) and closes it.
+' once no message box is open, and reads (Mono's MessageBoxForm keeps it in msgbox_text) and closes every
+' message box rather than waiting on it. When the steps are done and the window is still open, it notes each
+' control's text (and each list's items) and closes it.
 Public Class Window
     Public ReadOnly Messages As New List(Of String)
     Public ReadOnly Texts As New Dictionary(Of String, String)
