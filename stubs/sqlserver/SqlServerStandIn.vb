@@ -103,10 +103,11 @@ Module SqlServerStandIn
                 Next
                 command.CommandText = "SELECT * FROM " & exec.Groups(1).Value & "(" & String.Join(", ", Enumerable.Range(1, command.Parameters.Count).Select(Function(i) "$" & i)) & ")"
                 Using reader As NpgsqlDataReader = command.ExecuteReader()
+                    Dim ints As Boolean() = Enumerable.Range(0, reader.FieldCount).Select(Function(i) reader.GetFieldType(i) Is GetType(Integer)).ToArray()
                     w.Write(CByte(&H81)) : w.Write(CShort(reader.FieldCount))
                     For i As Integer = 0 To reader.FieldCount - 1
                         w.Write(0) : w.Write(CShort(1))
-                        If reader.GetFieldType(i) Is GetType(Integer) Then
+                        If ints(i) Then
                             w.Write(New Byte() {&H26, 4})
                         Else
                             w.Write(CByte(&HE7)) : w.Write(CShort(8000)) : w.Write(New Byte() {9, 4, &HD0, 0, &H34})
@@ -117,7 +118,7 @@ Module SqlServerStandIn
                     While reader.Read()
                         w.Write(CByte(&HD1))
                         For i As Integer = 0 To reader.FieldCount - 1
-                            If reader.GetFieldType(i) Is GetType(Integer) Then
+                            If ints(i) Then
                                 If reader.IsDBNull(i) Then w.Write(CByte(0)) Else w.Write(CByte(4)) : w.Write(reader.GetInt32(i))
                             ElseIf reader.IsDBNull(i) Then
                                 w.Write(CUShort(&HFFFF))
