@@ -135,7 +135,7 @@ Public Class Form1
             dtuser = GetDataTable(str, EncryptDecrypt(strConnectionString, 300))
 
             If dtuser.Rows.Count > 0 Then
-                Dim tmedate As String = DateTime.Now.ToString("ddMMyyyy-hhmss tt").Replace(" ", "")
+                Dim tmedate As String = DateTime.Now.ToString("ddMMyyyy-hhmmss tt").Replace(" ", "")
                 conURL = conURL & dtuser.Rows(0)("UserID") & "&Macaddress=" & macaddressUser.Replace(".", "").Replace(" ", "") & "&Computername=" & computernameUser.Replace(".", "").Replace(" ", "") & "&Windowloginname=" & winUserName.Replace(".", "").Replace(" ", "") & "&IPAddress=" & ipaddressUser.Replace(".", "").Replace(" ", "") & "&DateTime=" & tmedate
 
                 UserID = dtuser.Rows(0)("UserID").ToString.Trim
@@ -497,8 +497,7 @@ Public Class Form1
             comm.Connection.Open()
             comm.ExecuteNonQuery()
         Catch ex As SqlException
-            MessageBox.Show(ex.Message)
-            Return
+            Throw
         Finally
             comm.Connection.Close()
         End Try

@@ -49,6 +49,7 @@ Public Class LoadTests
         Dim window As Window = Window.Run()
         Assert.StartsWith("Object reference not set to an instance of an object", Assert.Single(window.Messages))
         Assert.False(window.ClosedItself)
+        Assert.Empty(window.Items("ComboBox3"))
     End Sub
 
     <Fact>
