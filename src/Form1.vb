@@ -496,8 +496,6 @@ Public Class Form1
         Try
             comm.Connection.Open()
             comm.ExecuteNonQuery()
-        Catch ex As SqlException
-            Throw
         Finally
             comm.Connection.Close()
         End Try
