@@ -16,7 +16,7 @@ Public Class Form1
     Dim ipaddressUser As String = ""
     Dim macaddressUser As String = ""
     Dim winUserName As String = ""
-    Dim macaddressUserLast As String = ""
+    Dim macaddressUserFirst As String = ""
 
     Dim VersionToken As String = "5.1"
     Dim strConnectionString As String = "şŉŞŚŉŞđĝĕĞĂĝĚĔĂĝĔĂĘęĀĝĚęĘėťłŅŘŅōŀČůōŘōŀŃŋđŶũŸŭėżŉŞşŅşŘČſŉŏřŞŅŘŕČťłŊŃđŸŞřŉėŹşŉŞČťŨđūōŘŉŻōŕėżōşşśŃŞňđŶŉŘŬŇńŬłĝė"
@@ -104,7 +104,7 @@ Public Class Form1
     End Sub
 
     Sub Route(ByVal ModuleType As Integer)
-        Dim usernaem As String = ""
+        Dim username As String = ""
         Dim pwd As String = ""
         Dim UserID As String = ""
         Dim Usersecflage As String = ""
@@ -112,7 +112,7 @@ Public Class Form1
         Dim Computername As String = ""
         Dim Windowloginname As String = ""
 
-        usernaem = textBox1.Text
+        username = textBox1.Text
         pwd = textBox2.Text
 
         Dim dtuser As DataTable
@@ -131,7 +131,7 @@ Public Class Form1
         Else
             'Access Control end And User Validation.
 
-            str = " EXEC spGetSecUserByID '" & SqlText(usernaem) & "', '" & SqlText(pwd) & "'"
+            str = " EXEC spGetSecUserByID '" & SqlText(username) & "', '" & SqlText(pwd) & "'"
             dtuser = GetDataTable(str, EncryptDecrypt(strConnectionString, 300))
 
             If dtuser.Rows.Count > 0 Then
@@ -149,7 +149,7 @@ Public Class Form1
                     Me.Close()
                 Else
                     If (Macaddress.Length < 10) Then
-                        str = " EXEC spSecUserInsertUpdate '" & SqlText(macaddressUserLast) & "', '" & SqlText(usernaem) & "', '" & SqlText(pwd) & "'"
+                        str = " EXEC spSecUserInsertUpdate '" & SqlText(macaddressUserFirst) & "', '" & SqlText(username) & "', '" & SqlText(pwd) & "'"
                         ExecuteNonQry(str, EncryptDecrypt(strConnectionString, 300))
 
                         MessageBox.Show("Wellcome to the Security Login. Please Re-Login.!", "Security Token Ganerator", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -254,7 +254,7 @@ Public Class Form1
     Private Function GetMACAddress() As String
         Dim sMacAddress As String
         Dim sReturnMAC As String = ""
-        macaddressUserLast = ""
+        macaddressUserFirst = ""
         Try
             Dim nics() As NetworkInterface
             Dim intLoop As Integer
@@ -264,8 +264,8 @@ Public Class Form1
                     If nics(intLoop).GetPhysicalAddress.ToString.Trim <> "" Then
                         If Not sReturnMAC.Contains(nics(intLoop).GetPhysicalAddress.ToString.Trim) Then
                             sReturnMAC = sReturnMAC & nics(intLoop).GetPhysicalAddress.ToString.Trim & ";"
-                            If macaddressUserLast = "" Then
-                                macaddressUserLast = nics(intLoop).GetPhysicalAddress.ToString.Trim & ";"
+                            If macaddressUserFirst = "" Then
+                                macaddressUserFirst = nics(intLoop).GetPhysicalAddress.ToString.Trim & ";"
                             End If
                         End If
                     End If
@@ -278,18 +278,18 @@ Public Class Form1
         Return sMacAddress
     End Function
 
-    Public Function EncryptDecrypt(ByVal szPlainText As String, ByVal szEncryptionKey As Integer) As String
+    Public Function EncryptDecrypt(ByVal szPlainText As String, ByVal encryptionKey As Integer) As String
 
         Dim plainText As New StringBuilder(szPlainText)
         Dim outputText As New StringBuilder(szPlainText.Length)
 
-        Dim iChar As Char
+        Dim character As Char
 
 
         For i As Integer = 0 To szPlainText.Length - 1
-            iChar = plainText(i)
-            iChar = ChrW(AscW(iChar) Xor szEncryptionKey)
-            outputText.Append(iChar)
+            character = plainText(i)
+            character = ChrW(AscW(character) Xor encryptionKey)
+            outputText.Append(character)
         Next
 
         Return outputText.ToString()
@@ -300,8 +300,8 @@ Public Class Form1
         For Each pingIP As String In split(AllIP)
             If My.Computer.Network.Ping(pingIP) Then
                 If pingIP = EncryptDecrypt(IP, 300) Then
-                    Dim audit As String = GetsqlConnection("EXEC spGetSecModule", EncryptDecrypt(strConnectionString, 300))
-                    If audit = "" Then
+                    Dim connectionError As String = GetSqlConnectionError("EXEC spGetSecModule", EncryptDecrypt(strConnectionString, 300))
+                    If connectionError = "" Then
                         connString = strConnectionString
                     Else
                         connString = strConnectionStringLive
@@ -331,9 +331,9 @@ Public Class Form1
     End Function
 
     Private Function URLPing(ByVal URL As String) As Boolean
-        Dim iIndex As String() = URL.Split("/")
+        Dim urlParts As String() = URL.Split("/")
 
-        If My.Computer.Network.Ping(iIndex(2), 1000) Then
+        If My.Computer.Network.Ping(urlParts(2), 1000) Then
             Return True
         End If
 
@@ -376,13 +376,13 @@ Public Class Form1
         Using NodeKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(NODE_NAME)
             For Each SubKey As String In NodeKey.GetSubKeyNames()
                 Using SubKey_Key As Microsoft.Win32.RegistryKey = NodeKey.OpenSubKey(SubKey)
-                    Dim EXEKeyValue As String = SubKey_Key.GetValue(String.Empty)
+                    Dim BrowserName As String = SubKey_Key.GetValue(String.Empty)
 
-                    If EXEKeyValue = "Microsoft Edge" Then Continue For
+                    If BrowserName = "Microsoft Edge" Then Continue For
 
                     Using EXE_Key As Microsoft.Win32.RegistryKey = SubKey_Key.OpenSubKey("shell\open\command")
-                        Dim p As String = EXE_Key.GetValue(String.Empty)
-                        Browsers.Add(New Browser With {.Name = EXEKeyValue, .Exe = p.Trim("""").ToLower()})
+                        Dim ExePath As String = EXE_Key.GetValue(String.Empty)
+                        Browsers.Add(New Browser With {.Name = BrowserName, .Exe = ExePath.Trim("""").ToLower()})
                     End Using
                 End Using
             Next
@@ -460,7 +460,7 @@ Public Class Form1
         Return Nothing
     End Function
 
-    Private Function GetsqlConnection(ByVal query As String, ByVal ConnectionString As String) As String
+    Private Function GetSqlConnectionError(ByVal query As String, ByVal ConnectionString As String) As String
         Dim da As New SqlDataAdapter(query, ConnectionString)
         Dim ds As New DataSet()
         Try
