@@ -280,14 +280,13 @@ Public Class Form1
 
     Public Function EncryptDecrypt(ByVal szPlainText As String, ByVal encryptionKey As Integer) As String
 
-        Dim plainText As New StringBuilder(szPlainText)
         Dim outputText As New StringBuilder(szPlainText.Length)
 
         Dim character As Char
 
 
         For i As Integer = 0 To szPlainText.Length - 1
-            character = plainText(i)
+            character = szPlainText(i)
             character = ChrW(AscW(character) Xor encryptionKey)
             outputText.Append(character)
         Next
@@ -308,11 +307,7 @@ Public Class Form1
                     End If
                     Exit For
                 ElseIf pingIP = EncryptDecrypt(LocalIP, 300) Then
-                    If str = "" Then
-                        connString = strConnectionStringLive
-                    Else
-                        connString = strConnectionStringLive
-                    End If
+                    connString = strConnectionStringLive
                     Exit For
                 ElseIf pingIP = EncryptDecrypt(LiveIP, 300) Then
                     connString = strConnectionStringLive
@@ -325,9 +320,7 @@ Public Class Form1
     End Function
 
     Private Function split(ByVal ip As String) As String()
-        Dim aKey As String = EncryptDecrypt(ip, 300)
-        Dim aArray As String() = aKey.Split(",")
-        split = aArray
+        split = EncryptDecrypt(ip, 300).Split(",")
     End Function
 
     Private Function URLPing(ByVal URL As String) As Boolean
